@@ -247,13 +247,13 @@ ByVal lpFileName As String) As Int32
 
 
     ''' <summary>
-    ''' A missing key or file gives an empty string, because the default passed is Nothing. Values
+    ''' A missing key or file gives an empty string, because the default passed is empty. Values
     ''' longer than the 32768-character buffer are cut.
     ''' </summary>
     Public Function lireINI(ByVal fichier As String, ByVal Entete As String, ByVal Variable As String) As String
         Dim retLong As Int32
         Dim texteRecupere As New System.Text.StringBuilder(32768)
-        Dim valeurDefaut As String = Nothing
+        Dim valeurDefaut As String = ""
         Try
             retLong = GetPrivateProfileString(Entete, Variable, valeurDefaut, texteRecupere, 32768, fichier)
             Return texteRecupere.ToString
@@ -269,12 +269,12 @@ ByVal lpFileName As String) As Int32
         End Try
     End Sub
     ''' <summary>
-    ''' Only the exact text "0" reads as False. Anything else, including the empty string of a
-    ''' missing key, reads as True.
+    ''' Only the exact texts "0" and "False" (written by Str) read as False. Anything else, including
+    ''' the empty string of a missing key, reads as True.
     ''' </summary>
     Public Function string_boolean(ByVal s As String) As Boolean
         Try
-            If s = "0" Then Return False
+            If s = "0" Or s = "False" Then Return False
             Return True
         Catch ex As Exception
         End Try
@@ -661,8 +661,8 @@ ByVal lpFileName As String) As Int32
 
 
     ''' <summary>
-    ''' Writes FichierSource, resized, into FichierDestination. AutoSize makes PictureBox1 take the
-    ''' image's pixel size, which gives x_i and y_i. Mode 3 keeps that size. Mode 4 sets the longer
+    ''' Writes FichierSource, resized, into FichierDestination. The image's pixel size gives x_i
+    ''' and y_i. Mode 3 keeps that size. Mode 4 sets the longer
     ''' side to the matching screen side, e.g. 2000x1000 on 1920x1080 gives 1920x960. Other modes
     ''' compare aspect ratios and match the side that makes the picture cover the screen, e.g.
     ''' 3000x1000 (ratio 3) against 1.78 gives 3240x1080.
@@ -673,8 +673,8 @@ ByVal lpFileName As String) As Int32
             Form5.PictureBox1.SizeMode = PictureBoxSizeMode.AutoSize
             Form5.PictureBox1.Image = System.Drawing.Image.FromFile(FichierSource)
 
-            Dim x_i As Integer = Form5.PictureBox1.Width
-            Dim y_i As Integer = Form5.PictureBox1.Height
+            Dim x_i As Integer = Form5.PictureBox1.Image.Width
+            Dim y_i As Integer = Form5.PictureBox1.Image.Height
 
             Dim New_x As Integer
             Dim New_y As Integer

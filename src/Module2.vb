@@ -62,7 +62,7 @@ Module Module2
 
 
     ''' <summary>
-    ''' Returns "WxH" in pixels, read from an AutoSize picture box, or Nothing when the file is
+    ''' Returns "WxH" in pixels, read from the loaded image, or Nothing when the file is
     ''' missing or cannot be loaded. The image is disposed afterwards so the file is not held open.
     ''' </summary>
     Private Function Size_Image(FichierSource As String) As String
@@ -76,8 +76,8 @@ Module Module2
                 Form5.PictureBox1.SizeMode = PictureBoxSizeMode.AutoSize
                 Form5.PictureBox1.Image = System.Drawing.Bitmap.FromFile(FichierSource)
 
-                WSource = Form5.PictureBox1.Width
-                HSource = Form5.PictureBox1.Height
+                WSource = Form5.PictureBox1.Image.Width
+                HSource = Form5.PictureBox1.Image.Height
                 WxH = CStr(WSource) & "x" & CStr(HSource)
                 Form5.PictureBox1.Image.Dispose()
                 Return WxH
@@ -99,7 +99,7 @@ Module Module2
             NewW = desktopW * Image_size_pile / 100
             NewH = desktopH * Image_size_pile / 100
 
-            Dim namein As String = """" & path_source & """" & " -resize " & NewW & "x" & NewH & " """ & path_destination
+            Dim namein As String = """" & path_source & """" & " -resize " & NewW & "x" & NewH & " """ & path_destination & """"
 
             image_convert(namein)
         Catch ex As Exception
@@ -118,7 +118,7 @@ Module Module2
             NewW = desktopW / ((desktopW / desktopH) * 2)
             NewH = desktopH / ((desktopW / desktopH) * 2)
 
-            Dim namein As String = """" & path_source & """" & " -resize " & NewW & "x" & NewH & " """ & path_destination
+            Dim namein As String = """" & path_source & """" & " -resize " & NewW & "x" & NewH & " """ & path_destination & """"
             image_convert(namein)
         Catch ex As Exception
         End Try
@@ -295,7 +295,7 @@ Module Module2
                 y = "+" & Int(Decalage_image_H / 2) + Random.Next(0, Int(desktopH - HImage))
             End If
 
-            Dim namein As String = "-geometry " + x + y + " """ + Source_path + """ """ + Image_Fond_defo + """ """ + Destination_path
+            Dim namein As String = "-geometry " + x + y + " """ + Source_path + """ """ + Image_Fond_defo + """ """ + Destination_path + """"
             image_composite(namein)
         End If
 
@@ -525,7 +525,7 @@ Module Module2
                 Nom_pile = ""
             End If
 
-            Dim namein As String = "-geometry " + x + y + " """ + Source_path + """ """ + Image_Fond + """ """ + Destination_path
+            Dim namein As String = "-geometry " + x + y + " """ + Source_path + """ """ + Image_Fond + """ """ + Destination_path + """"
             image_composite(namein)
 
 
@@ -541,7 +541,7 @@ Module Module2
 
     Public Sub Masque_Noir(W As String, H As String)
         ' Creates a solid black desktop-sized image used as a fallback background.
-        Dim namein As String = "-size " & W & "x" & H & " xc:black " & """" & repfond_TMP & "MASK_noir.jpg"
+        Dim namein As String = "-size " & W & "x" & H & " xc:black " & """" & repfond_TMP & "MASK_noir.jpg" & """"
         image_convert(namein)
     End Sub
 
