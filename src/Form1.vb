@@ -89,6 +89,8 @@ Public Class Form1
     End Sub
 
     Private Sub NUD_Time_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles NUD_Time.ValueChanged
+        ' Mono raises ValueChanged while the designer sets the minimum, before the window opens.
+        If Form1_open = False Then Exit Sub
         Wallpaper_Time = NUD_Time.Value
         Form3.Timer_Wallpaper.Interval = Wallpaper_Time * 60000
     End Sub

@@ -272,7 +272,10 @@ End Class
     <Test> Public Sub SettingsWindow_AutoStartStartMinAndIntervalTakeEffectAndComeBack()
         AutoStart = False
         StartMin = True
+        Wallpaper_Time = 15
+        Global.CyneDor.My.MyProject.Forms.Form1 = Nothing
         F3.OuvrirToolStripMenuItem.PerformClick()
+        Assert.AreEqual(15, F1.NUD_Time.Value)
         F1.CB_AutoStart.Checked = True
         Dim run As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
         Assert.AreEqual(Application.ExecutablePath, run.GetValue("CyneDor"))
