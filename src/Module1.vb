@@ -364,7 +364,7 @@ ByVal lpFileName As String) As Int32
                         Fich_Fond_JPG = s_Images
                     End If
                 Else
-                    Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                    Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                     If Not File.Exists(Fich_Fond_JPG) Then
                         Fich_Fond_JPG = repfond_TMP & "MASK_noir.jpg"
                         If Not File.Exists(Fich_Fond_JPG) Then Masque_Noir(CStr(desktopW), CStr(desktopH))
@@ -418,17 +418,17 @@ ByVal lpFileName As String) As Int32
 
         If Random_wallpaper = True Then
             If NB_Fond > 0 Then
-                Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                 If Reset_pile = True Then
                     Reset_pile = False
                     If Wallpaper_fix = True Then
                         Fich_Fond_JPG = Fond(index_Fond)
                     Else
-                        Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                        Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                     End If
                     Choix_fond_ecran_seul(s_Images, Fich_Fond_JPG, s_JPG)
                 Else
-                    Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                    Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                 End If
             Else
                 If Reset_pile = True Then
@@ -475,17 +475,17 @@ ByVal lpFileName As String) As Int32
         Dim generator As New System.Random
         If Random_wallpaper = True Then
             If NB_Fond > 0 Then
-                Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                 If Reset_pile = True Then
                     Reset_pile = False
                     If Wallpaper_fix = True Then
                         Fich_Fond_JPG = Fond(index_Fond)
                     Else
-                        Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                        Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                     End If
                     Choix_fond_ecran_seul(s_Images, Fich_Fond_JPG, s_JPG)
                 Else
-                    Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond))
+                    Fich_Fond_JPG = Fond(generator.Next(1, NB_Fond + 1))
                 End If
             Else
                 If Reset_pile = True Then

@@ -620,7 +620,7 @@ Module Module2
         Dim Random_C As New Random()
         Dim color As Integer
 
-        color = Random_C.Next(1, 8)
+        color = Random_C.Next(1, 9)
         Select Case color
             Case 1
                 color_border_random = "White"

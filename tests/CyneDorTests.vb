@@ -381,6 +381,29 @@ End Class
         Assert.AreEqual(0, nb_pile)
     End Sub
 
+    <Test> Public Sub RandomPicks_ReachTheLastBackgroundAndEveryBorderColour()
+        Dessiner(Path.Combine(bgs, "grey.jpg"), 100, 100, Color.Gray)
+        Dessiner(Path.Combine(bgs, "navy.jpg"), 100, 100, Color.Navy)
+        chargerFond()
+        Choix_wallpaper = 0
+        Wallpaper_fix = False
+        Module1.Random = False
+        Fichier_Image = Path.Combine(pics, "a.jpg")
+        Dim fonds As New List(Of String)
+        For i As Integer = 1 To 30
+            If fonds.Count = 2 Then Exit For
+            SetWallpaper_now()
+            If Not fonds.Contains(Fich_Fond_JPG) Then fonds.Add(Fich_Fond_JPG)
+        Next
+        CollectionAssert.AreEquivalent({Fond(1), Fond(2)}, fonds)
+        Dim couleurs As New List(Of String)
+        For i As Integer = 1 To 2000
+            Dim c As String = color_border_random()
+            If Not couleurs.Contains(c) Then couleurs.Add(c)
+        Next
+        CollectionAssert.AreEquivalent({"White", "Black", "Gray", "Red3", "Yellow3", "Blue3", "Pink3", "Green3"}, couleurs)
+    End Sub
+
     <TestCase(0, 1920, 1080, 288, 54), TestCase(1, 1920, 1080, 1532, 54), TestCase(2, 1920, 1080, 1532, 926),
      TestCase(3, 1920, 1080, 288, 926), TestCase(4, 1920, 1080, 910, 490), TestCase(5, 1920, 1080, 1532, 490),
      TestCase(6, 1920, 1080, 288, 490), TestCase(7, 1920, 1080, 910, 54), TestCase(8, 1920, 1080, 910, 926),
