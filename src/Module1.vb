@@ -926,7 +926,7 @@ ByVal lpFileName As String) As Int32
     ''' extension goes into fichier(1..N), and the list is sorted. It is then written as Img1..ImgN,
     ''' with N in the "nb" attribute. A fresh random order of 1..N is written next, and both files
     ''' are reopened. Nb_CyneDor_Pictures stays 0 until the scan ends. If the scan throws, it stays 0
-    ''' and the files on disk keep their previous contents.
+    ''' and the files on disk keep their previous contents. A subfolder that cannot be read is skipped.
     ''' </summary>
     Public Sub Sauvegarder_Configuration(ByVal ipath As String)
         Try
@@ -944,7 +944,7 @@ ByVal lpFileName As String) As Int32
             CyneDor_Pictures_XML.CreateElement("xml", "Chemin", Nothing, 0)
             Nb_CyneDor_Pictures = 0
 
-            For Each TEXTE In Directory.GetFiles(ipath, "*", p_search)
+            For Each TEXTE In Lister_Fichiers(ipath, "*", p_search)
                 If Extention_OK(TEXTE) Then
 
                     Nb_CyneDor_Pictures += 1

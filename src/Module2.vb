@@ -681,9 +681,8 @@ Module Module2
                 sopt = SearchOption.AllDirectories
 
                 If Directory.Exists(ipath) Then
-                    ' Searches every subfolder. GetFiles returns the whole list at once, so a
-                    ' failure adds no files at all.
-                    aryfiles = Directory.GetFiles(ipath, ext, sopt)
+                    ' Searches every subfolder; one that cannot be read is skipped.
+                    aryfiles = Lister_Fichiers(ipath, ext, sopt)
                     For Each fichier In aryfiles
                         NB_Fond = NB_Fond + 1
                         ReDim Preserve Fond(NB_Fond)
@@ -694,5 +693,22 @@ Module Module2
         Catch ex As Exception
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Directory.GetFiles, except that a subfolder the user cannot read is skipped instead of
+    ''' making the whole search fail.
+    ''' </summary>
+    Public Function Lister_Fichiers(ByVal ipath As String, ByVal ext As String, ByVal sopt As SearchOption) As String()
+        Dim liste As New List(Of String)(Directory.GetFiles(ipath, ext))
+        If sopt = SearchOption.AllDirectories Then
+            For Each dossier As String In Directory.GetDirectories(ipath)
+                Try
+                    liste.AddRange(Lister_Fichiers(dossier, ext, sopt))
+                Catch ex As UnauthorizedAccessException
+                End Try
+            Next
+        End If
+        Return liste.ToArray()
+    End Function
 
 End Module

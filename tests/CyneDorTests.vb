@@ -345,6 +345,35 @@ End Class
 <TestFixture> Public Class Rules
     Inherits Base
 
+    Private Declare Function seteuid Lib "libc" (ByVal uid As Integer) As Integer
+    Private Declare Function chmod Lib "libc" (ByVal path As String, ByVal mode As Integer) As Integer
+
+    ''' <summary>Run as an ordinary user (nobody when the tests run as root), who cannot read "verrou".</summary>
+    <Test> Public Sub Scans_SkipASubfolderTheUserCannotRead()
+        For Each d As String In {pics, bgs}
+            Directory.CreateDirectory(Path.Combine(d, "verrou"))
+            Dessiner(Path.Combine(d, "verrou", "d.jpg"), 50, 50, Color.Gray)
+            chmod(Path.Combine(d, "verrou"), 0)
+        Next
+        Dessiner(Path.Combine(bgs, "f.jpg"), 50, 50, Color.Gray)
+        chmod(dir, &O777)
+        File.Delete(Fich_CyneDor_Pictures_XML)
+        File.Delete(Fich_CyneDor_Random_XML)
+        seteuid(65534)
+        Try
+            Sauvegarder_Configuration(pics)
+            chargerFond()
+        Finally
+            seteuid(0)
+            For Each d As String In {pics, bgs}
+                chmod(Path.Combine(d, "verrou"), &O755)
+            Next
+        End Try
+        Assert.AreEqual(3, Nb_CyneDor_Pictures)
+        StringAssert.Contains("nb=""3""", File.ReadAllText(Fich_CyneDor_Pictures_XML))
+        CollectionAssert.AreEqual({Nothing, Path.Combine(bgs, "f.jpg")}, Fond)
+    End Sub
+
     <Test> Public Sub ExtentionOK_AcceptsPictureExtensionsInAnyCaseOnly()
         For Each f As String In {"a.JPG", "b.jpeg", "c.Tiff", "d.png", "e.tga", "f.bmp", "g.gif", "h.jfif", "i.jpe", "j.tif"}
             Assert.IsTrue(Extention_OK(f), f)
