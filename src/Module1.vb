@@ -607,6 +607,7 @@ ByVal lpFileName As String) As Int32
                 ' Style "2" with TileWallpaper "0" stretches the picture to the screen.
                 regkey.SetValue("WallpaperStyle", "2")
                 regkey.SetValue("TileWallpaper", "0")
+                regkey.Close()
 
                 newImage = System.Drawing.Image.FromFile(s_Images)
                 newImage.Save(repfond_TMP & "WallPaper.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
@@ -637,6 +638,7 @@ ByVal lpFileName As String) As Int32
             regkey = Registry.CurrentUser.OpenSubKey("Control Panel\\Desktop", True)
             regkey.SetValue("WallpaperStyle", "1")
             regkey.SetValue("TileWallpaper", "0")
+            regkey.Close()
             newImage = System.Drawing.Image.FromFile(s_JPG)
             newImage.Save(repfond_TMP & "WallPaper.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
             ' Disposing releases the lock Image.FromFile keeps on the source file.
@@ -711,6 +713,8 @@ ByVal lpFileName As String) As Int32
             Dim g As Graphics
             g = Graphics.FromImage(bmpNewTarget)
             g.DrawImage(bmpNewSource, 0, 0, New_x, New_y)
+            g.Dispose()
+            bmpNewSource.Dispose()
             Form5.PictureBox2.Left = 5
             Form5.PictureBox2.Top = 5
             Form5.PictureBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage

@@ -149,6 +149,8 @@ Module Module2
             newimage = New Bitmap(WNew, HNew)
             newgraphics = Graphics.FromImage(newimage)
             newgraphics.DrawImage(bmp, 0, 0, WNew, HNew)
+            newgraphics.Dispose()
+            bmp.Dispose()
 
             Form5.PictureBox2.Left = 5
             Form5.PictureBox2.Top = 5
@@ -211,6 +213,7 @@ Module Module2
             imgFond = Image.FromFile(Image_Fond)
             HFond = imgFond.Height
             WFond = imgFond.Width
+            imgFond.Dispose()
 
             If WFond < HFond Then
                 HNew = desktopH
