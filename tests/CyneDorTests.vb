@@ -345,7 +345,7 @@ End Class
 <TestFixture> Public Class Rules
     Inherits Base
 
-    Private Declare Function seteuid Lib "libc" (ByVal uid As Integer) As Integer
+    Private Declare Function setfsuid Lib "libc" (ByVal uid As Integer) As Integer
     Private Declare Function chmod Lib "libc" (ByVal path As String, ByVal mode As Integer) As Integer
 
     ''' <summary>Run as an ordinary user (nobody when the tests run as root), who cannot read "verrou".</summary>
@@ -359,12 +359,12 @@ End Class
         chmod(dir, &O777)
         File.Delete(Fich_CyneDor_Pictures_XML)
         File.Delete(Fich_CyneDor_Random_XML)
-        seteuid(65534)
+        setfsuid(65534)
         Try
             Sauvegarder_Configuration(pics)
             chargerFond()
         Finally
-            seteuid(0)
+            setfsuid(0)
             For Each d As String In {pics, bgs}
                 chmod(Path.Combine(d, "verrou"), &O755)
             Next
