@@ -348,7 +348,7 @@ End Class
     Private Declare Function setfsuid Lib "libc" (ByVal uid As Integer) As Integer
     Private Declare Function chmod Lib "libc" (ByVal path As String, ByVal mode As Integer) As Integer
 
-    ''' <summary>Run as an ordinary user (nobody when the tests run as root), who cannot read "verrou".</summary>
+    ''' <summary>Scans with an ordinary user's file rights (nobody's when the tests run as root), which cannot read "verrou".</summary>
     <Test> Public Sub Scans_SkipASubfolderTheUserCannotRead()
         For Each d As String In {pics, bgs}
             Directory.CreateDirectory(Path.Combine(d, "verrou"))
