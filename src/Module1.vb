@@ -315,12 +315,12 @@ ByVal lpFileName As String) As Int32
             If Nb_CyneDor_Pictures > 0 Then
                 t_rnd_index = t_rnd_index + 1
                 If t_rnd_index > Nb_CyneDor_Pictures Then t_rnd_index = 1
-                xFile_CyneDor_Random.SetElementValue(("xml/IMG"), "Index", CStr(t_rnd_index), 0)
+                xFile_CyneDor_Random.SetElementValue("xml/IMG", "Index", CStr(t_rnd_index), 0)
                 xFile_CyneDor_Random.SaveFile(Fich_CyneDor_Random_XML)
                 ' Keys are zero-padded to match Ecrire_NEW_Aleatoire, e.g. index 7 reads
                 ' "TAB00007". The value read is a picture number, looked up as "Img" & n in the
                 ' picture list.
-                rnd = xFile_CyneDor_Random.GetElementValue(("xml/RND"), "TAB" & Format(t_rnd_index, "00000"), 0)
+                rnd = xFile_CyneDor_Random.GetElementValue("xml/RND", "TAB" & Format(t_rnd_index, "00000"), 0)
                 Dim chemin As String = xFile_CyneDor_Pictures.GetElementValue("xml/Chemin", "Img" & rnd, 0)
                 ' A missing file means the folder has changed, so the list and the random order
                 ' are rebuilt and this turn shows nothing.
@@ -915,7 +915,7 @@ ByVal lpFileName As String) As Int32
             Nb_CyneDor_Pictures = CInt(xFile_CyneDor_Pictures.GetAttribute("xml/Chemin", "nb", 0))
             xFile_CyneDor_Random.OpenFile(Fich_CyneDor_Random_XML)
 
-            t_rnd_index = CInt(xFile_CyneDor_Random.GetElementValue(("xml/IMG"), "Index", 0))
+            t_rnd_index = CInt(xFile_CyneDor_Random.GetElementValue("xml/IMG", "Index", 0))
             If Form1_open Then
                 Form1.VS_Images.Maximum = Nb_CyneDor_Pictures
                 Form1.VS_Images.Minimum = 0
