@@ -1,5 +1,4 @@
 Imports System.IO
-Imports VB = Microsoft.VisualBasic
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
@@ -286,16 +285,16 @@ Module Module2
             ' The random range keeps a 150 px margin only when the photo leaves more than that on
             ' both sides. Otherwise it may touch the edges. A photo larger than the desktop makes
             ' the range invalid and raises out of this sub, since there is no Try.
-            If (VB.Int(desktopW - WImage - decalage_x) > decalage_x) Then
-                x = "+" & Int(Decalage_image_W / 2) + Random.Next(decalage_x, Int(desktopW - WImage - decalage_x))
+            If (desktopW - WImage - decalage_x > decalage_x) Then
+                x = "+" & Int(Decalage_image_W / 2) + Random.Next(decalage_x, desktopW - WImage - decalage_x)
             Else
-                x = "+" & Int(Decalage_image_W / 2) + Random.Next(0, Int(desktopW - WImage))
+                x = "+" & Int(Decalage_image_W / 2) + Random.Next(0, desktopW - WImage)
             End If
 
-            If (VB.Int(desktopH - HImage - decalage_y) > decalage_y) Then
-                y = "+" & Int(Decalage_image_H / 2) + Random.Next(decalage_x, Int(desktopH - HImage - decalage_y))
+            If (desktopH - HImage - decalage_y > decalage_y) Then
+                y = "+" & Int(Decalage_image_H / 2) + Random.Next(decalage_x, desktopH - HImage - decalage_y)
             Else
-                y = "+" & Int(Decalage_image_H / 2) + Random.Next(0, Int(desktopH - HImage))
+                y = "+" & Int(Decalage_image_H / 2) + Random.Next(0, desktopH - HImage)
             End If
 
             Dim namein As String = "-geometry " + x + y + " """ + Source_path + """ """ + Image_Fond_defo + """ """ + Destination_path + """"
@@ -397,12 +396,12 @@ Module Module2
             Select Case nb_pile
 
                 Case 0
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + DecalageXImage))
                     Else
                         x = "+" + CStr(DecalageXImage)
                     End If
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + DecalageYImage))
                     Else
                         y = "+" + CStr(DecalageYImage)
@@ -410,102 +409,102 @@ Module Module2
 
 
                 Case 1
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + desktopW - WImage - DecalageXImage))
                     Else
-                        x = "+" + CStr(Int(desktopW - WImage - DecalageXImage))
+                        x = "+" + CStr(desktopW - WImage - DecalageXImage)
                     End If
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + DecalageYImage))
                     Else
                         y = "+" + CStr(DecalageYImage)
                     End If
 
                 Case 2
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + desktopW - WImage - DecalageXImage))
                     Else
-                        x = "+" + CStr(Int(desktopW - WImage - DecalageXImage))
+                        x = "+" + CStr(desktopW - WImage - DecalageXImage)
                     End If
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + desktopH - HImage - DecalageYImage))
                     Else
-                        y = "+" + CStr(Int(desktopH - HImage - DecalageYImage))
+                        y = "+" + CStr(desktopH - HImage - DecalageYImage)
                     End If
 
                 Case 3
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + DecalageXImage))
                     Else
                         x = "+" + CStr(DecalageXImage)
                     End If
 
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + desktopH - HImage - DecalageYImage))
                     Else
-                        y = "+" + CStr(Int(desktopH - HImage - DecalageYImage))
+                        y = "+" + CStr(desktopH - HImage - DecalageYImage)
                     End If
 
                 Case 4
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + desktopW / 2 - WImage / 2))
                     Else
                         x = "+" + CStr(Int(desktopW / 2 - WImage / 2))
                     End If
 
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + desktopH / 2 - HImage / 2))
                     Else
                         y = "+" + CStr(Int(desktopH / 2 - HImage / 2))
                     End If
 
                 Case 5
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + desktopW - WImage - DecalageXImage))
                     Else
-                        x = "+" + CStr(Int(desktopW - WImage - DecalageXImage))
+                        x = "+" + CStr(desktopW - WImage - DecalageXImage)
                     End If
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + desktopH / 2 - HImage / 2))
                     Else
                         y = "+" + CStr(Int(desktopH / 2 - HImage / 2))
                     End If
 
                 Case 6
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + DecalageXImage))
                     Else
                         x = "+" + CStr(DecalageXImage)
                     End If
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + desktopH / 2 - HImage / 2))
                     Else
                         y = "+" + CStr(Int(desktopH / 2 - HImage / 2))
                     End If
 
                 Case 7
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + desktopW / 2 - WImage / 2))
                     Else
                         x = "+" + CStr(Int(desktopW / 2 - WImage / 2))
                     End If
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + DecalageYImage))
                     Else
                         y = "+" + CStr(DecalageYImage)
                     End If
 
                 Case 8
-                    If (VB.Int(WFond - desktopW) > 0) Then
+                    If (WFond - desktopW > 0) Then
                         x = "+" + CStr(Int(Decalage_image_W / 2 + desktopW / 2 - WImage / 2))
                     Else
                         x = "+" + CStr(Int(desktopW / 2 - WImage / 2))
                     End If
 
-                    If (VB.Int(HFond - desktopH) > 0) Then
+                    If (HFond - desktopH > 0) Then
                         y = "+" + CStr(Int(Decalage_image_H / 2 + desktopH - HImage - DecalageYImage))
                     Else
-                        y = "+" + CStr(Int(desktopH - HImage - DecalageYImage))
+                        y = "+" + CStr(desktopH - HImage - DecalageYImage)
                     End If
 
                 Case Else
