@@ -292,7 +292,7 @@ Module Module2
             End If
 
             If (desktopH - HImage - decalage_y > decalage_y) Then
-                y = "+" & Int(Decalage_image_H / 2) + Random.Next(decalage_x, desktopH - HImage - decalage_y)
+                y = "+" & Int(Decalage_image_H / 2) + Random.Next(decalage_y, desktopH - HImage - decalage_y)
             Else
                 y = "+" & Int(Decalage_image_H / 2) + Random.Next(0, desktopH - HImage)
             End If
