@@ -251,11 +251,10 @@ ByVal lpFileName As String) As Int32
     ''' longer than the 32768-character buffer are cut.
     ''' </summary>
     Public Function lireINI(ByVal fichier As String, ByVal Entete As String, ByVal Variable As String) As String
-        Dim retLong As Int32
         Dim texteRecupere As New System.Text.StringBuilder(32768)
         Dim valeurDefaut As String = ""
         Try
-            retLong = GetPrivateProfileString(Entete, Variable, valeurDefaut, texteRecupere, 32768, fichier)
+            GetPrivateProfileString(Entete, Variable, valeurDefaut, texteRecupere, 32768, fichier)
             Return texteRecupere.ToString
         Catch
             Return valeurDefaut
@@ -263,8 +262,7 @@ ByVal lpFileName As String) As Int32
     End Function
     Public Sub ecrireINI(ByVal fichier As String, ByVal entete As String, ByVal variable As String, ByVal valeur As String)
         Try
-            Dim retLong As Int32
-            retLong = WritePrivateProfileString(entete, variable, valeur, fichier)
+            WritePrivateProfileString(entete, variable, valeur, fichier)
         Catch ex As Exception
         End Try
     End Sub
@@ -527,9 +525,8 @@ ByVal lpFileName As String) As Int32
     ''' branch applies the wallpaper itself. Modes 0 to 2 leave their result in WallPaper.jpg for
     ''' the SetWallpaper_temp call in SetWallpaper_now.
     ''' </summary>
-    Public Sub SetWallpaper(ByVal New_Fichier_Image As String, ByVal choix As Integer)
+    Public Sub SetWallpaper(ByVal s_Images As String, ByVal choix As Integer)
         Try
-            Dim s_Images As String
             Dim s_Images_resize As String
             Dim s_Images_temp As String
             Dim s_JPG As String
@@ -539,12 +536,10 @@ ByVal lpFileName As String) As Int32
             s_Images_temp = repfond_TMP & "Bing-temp.png"
             s_JPG = repfond_TMP & "WallPaper.jpg"
             s_Pile = repfond_TMP & "WallPaper_old.jpg"
-            Dim generator As New System.Random
 
             desktopW = Screen.PrimaryScreen.Bounds.Width
             desktopH = Screen.PrimaryScreen.Bounds.Height
-            If File.Exists(New_Fichier_Image) Then '*recupere le chemin vers le fichier image d?ir? par l'utilisateur
-                s_Images = New_Fichier_Image
+            If File.Exists(s_Images) Then '*recupere le chemin vers le fichier image d?ir? par l'utilisateur
                 Select Case choix
                     Case 0
 
@@ -597,11 +592,9 @@ ByVal lpFileName As String) As Int32
 
     Sub SetWallpaper_DEF(ByVal ipath As String) '* initialisation du changement de fond d'?rand de l'utilisateur
         Try
-            Dim s_Images As String
             Dim newImage As System.Drawing.Image
 
             If File.Exists(ipath) Then '*recupere le chemin vers le fichier image d?ir? par l'utilisateur
-                s_Images = ipath
                 Dim regkey As RegistryKey
                 regkey = Registry.CurrentUser.OpenSubKey("Control Panel\\Desktop", True)
                 ' Style "2" with TileWallpaper "0" stretches the picture to the screen.
@@ -609,7 +602,7 @@ ByVal lpFileName As String) As Int32
                 regkey.SetValue("TileWallpaper", "0")
                 regkey.Close()
 
-                newImage = System.Drawing.Image.FromFile(s_Images)
+                newImage = System.Drawing.Image.FromFile(ipath)
                 newImage.Save(repfond_TMP & "WallPaper.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
                 newImage.Dispose()
 

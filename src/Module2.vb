@@ -132,22 +132,17 @@ Module Module2
         Dim newimage As Bitmap
         Dim bmp As Bitmap
         Dim newgraphics As Graphics
-        Dim WNew As Integer
-        Dim HNew As Integer
 
         Try
             Form5.PictureBox1.Visible = False
             Form5.PictureBox1.SizeMode = PictureBoxSizeMode.AutoSize
             Form5.PictureBox1.Image = System.Drawing.Bitmap.FromFile(FichierSource)
 
-            WNew = W
-            HNew = H
-
             bmp = New Bitmap(Form5.PictureBox1.Image)
 
-            newimage = New Bitmap(WNew, HNew)
+            newimage = New Bitmap(W, H)
             newgraphics = Graphics.FromImage(newimage)
-            newgraphics.DrawImage(bmp, 0, 0, WNew, HNew)
+            newgraphics.DrawImage(bmp, 0, 0, W, H)
             newgraphics.Dispose()
             bmp.Dispose()
 
@@ -155,8 +150,8 @@ Module Module2
             Form5.PictureBox2.Top = 5
             Form5.PictureBox2.SizeMode = PictureBoxSizeMode.StretchImage
 
-            Form5.PictureBox2.Width = WNew
-            Form5.PictureBox2.Height = HNew
+            Form5.PictureBox2.Width = W
+            Form5.PictureBox2.Height = H
             Form5.PictureBox2.Image = newimage
             Form5.PictureBox2.Image.Save(FichierDestination, Imaging.ImageFormat.Jpeg)
             Form5.PictureBox1.Image.Dispose()
