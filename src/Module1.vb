@@ -688,9 +688,9 @@ ByVal lpFileName As String) As Int32
                         New_y = New_x * y_i / x_i
                     End If
                 Case Else
-                    Dim w_RD1 As Double = Screen.PrimaryScreen.Bounds.Width / Screen.PrimaryScreen.Bounds.Height
-                    Dim w_RD As Double = x_i / y_i
-                    If w_RD > w_RD1 Then
+                    Dim ratioDesktop As Double = Screen.PrimaryScreen.Bounds.Width / Screen.PrimaryScreen.Bounds.Height
+                    Dim ratioImage As Double = x_i / y_i
+                    If ratioImage > ratioDesktop Then
                         New_y = Screen.PrimaryScreen.Bounds.Height
                         New_x = New_y * x_i / y_i
                     Else

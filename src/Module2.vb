@@ -605,11 +605,11 @@ Module Module2
         End If
     End Sub
 
-    Public Sub Polaroid_image(Source_path As String, Destination_path As String, Fichier_source As String)
+    Public Sub Polaroid_image(Source_path As String, Destination_path As String, Legende As String)
         Dim namein As String
         ' The caption text comes from the third argument, and an empty caption leaves the frame
         ' unlabelled.
-        namein = "-caption " + """" + Fichier_source + """" + " " + """" + Source_path + """ -gravity center -background xc:transparent +polaroid " + """" + Destination_path + """"
+        namein = "-caption " + """" + Legende + """" + " " + """" + Source_path + """ -gravity center -background xc:transparent +polaroid " + """" + Destination_path + """"
         image_convert(namein)
     End Sub
 
